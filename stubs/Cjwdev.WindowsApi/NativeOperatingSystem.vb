@@ -13,7 +13,7 @@ Public Class NativeOperatingSystem
         If Not File.Exists(fontFilePath) Then Throw New FileNotFoundException("Font file not found: " & fontFilePath)
         Dim Header(3) As Byte
         Using Stream As FileStream = File.OpenRead(fontFilePath)
-            Stream.Read(Header, 0, 4)
+            Stream.Read(Header, 0, Header.Length)
         End Using
         Dim Signature As String = Encoding.ASCII.GetString(Header)
         If Signature <> ChrW(0) & ChrW(1) & ChrW(0) & ChrW(0) AndAlso Signature <> "true" AndAlso Signature <> "OTTO" AndAlso Signature <> "ttcf" AndAlso Not Signature.StartsWith("MZ") Then
